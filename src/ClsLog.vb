@@ -17,11 +17,11 @@ Public Class ClsLog
         Set(ByVal Value As String)
             Dim MyPath As String = GetFullPath(Value)
             Dim VarLogDate As String = Date.Now.ToString("yyMMdd")
-            Dim Parts() As String = Split(MyPath, "\")
+            Dim Parts() As String = Split(MyPath, IO.Path.DirectorySeparatorChar)
             ' The yyMMdd date goes in front of the file name, so "run.log" becomes yyMMdd followed
             ' by "run.log" and each day gets its own file.
             Parts(UBound(Parts)) = VarLogDate & Parts(UBound(Parts))
-            MyPath = Join(Parts, "\")
+            MyPath = Join(Parts, IO.Path.DirectorySeparatorChar)
             'CHECK IF FILE IS EXISTING FOR TODAY
             If System.IO.File.Exists(MyPath) Then
                 Dim VarCreationTime As Date = System.IO.File.GetCreationTime(MyPath)
@@ -34,6 +34,7 @@ Public Class ClsLog
                 End If
             End If
             'IF NO THEN CREATE FILE
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(MyPath))
             MyFilePath = MyPath
             LogWrite("LogFileName = " & MyPath)
             LogWrite("LogFileReady----OK")
@@ -49,15 +50,15 @@ Public Class ClsLog
         Dim MyName As String
         Dim VarMirror As Long
         MyName = System.Reflection.Assembly.GetExecutingAssembly.Location
-        Dim Parts() As String = Split(MyName, "\")
+        Dim Parts() As String = Split(MyName, IO.Path.DirectorySeparatorChar)
         Dim VarUBound As Long = UBound(Parts)
         MyName = Parts(0)
         ' Skips the last part, the assembly file name, so "C:\App\tool.exe" gives "C:\App\Files\"
         ' plus the name.
         For VarMirror = 1 To VarUBound - 1
-            MyName = MyName & "\" & Parts(CInt(VarMirror))
+            MyName = MyName & IO.Path.DirectorySeparatorChar & Parts(CInt(VarMirror))
         Next VarMirror
-        MyName = MyName & "\Files\" & VarFileName
+        MyName = MyName & IO.Path.DirectorySeparatorChar & "Files" & IO.Path.DirectorySeparatorChar & VarFileName
         GetFullPath = MyName
     End Function 'DONE BASED ON ASSEMBLY FULL PATH NOT FORM PATH
     Public Sub DeleteOldFile(ByVal TargetFileName As String, ByVal VarDays As Long)    'REMOVE LOG FILES IN Files FOLDER IF OLDER THAN GIVEN DAYS
