@@ -85,7 +85,8 @@ Public Class ClsLog
             Dim VarText As String = ""
             VarText = vbTab & vbTab
             If AdvancedMode Then
-                Dim VarElapsedMS As Integer = VarDayTickCount - LastTickOnDay
+                ' Counted modulo 2^32, so the tick counter's wrap gives the true elapsed ms.
+                Dim VarElapsedMS As Long = (CLng(VarDayTickCount) - LastTickOnDay + &H100000000L) Mod &H100000000L
                 ' On the first write, and when no ticks have passed, the plain two-tab indent is
                 ' kept.
                 If VarElapsedMS <> 0 And IsTimeShowStarted Then
@@ -95,7 +96,8 @@ Public Class ClsLog
             VarText = VarText & VarLogTxt
             objWriter.WriteLine(VarText)
         Catch ex As Exception
-
+            objWriter.Close()
+            Throw
         End Try
         objWriter.Close()
         LastTimeLogged = VarTimeString

@@ -34,6 +34,13 @@ Public Class ClsLogTests
         Assert.Matches("(?m)^\d\d:\d\d:\d\d$", Content)
         Assert.Contains(vbLf & vbTab & vbTab & "first" & vbLf, Content.Replace(vbCr, ""))
         Assert.Matches("(?m)^\t\d+\tsecond$", Content)
+
+        ' The last write's tick lies across the counter's wrap from now, so plain Integer
+        ' subtraction overflows; the entry must still be written with the elapsed ms.
+        Dim Now As Integer = My.Computer.Clock.TickCount
+        GetType(ClsLog).GetField("LastTickOnDay", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Log, If(Now >= 0, Integer.MinValue, Integer.MaxValue))
+        Log.LogWrite("wrapped")
+        Assert.Matches("(?m)^\t\d+\twrapped$", File.ReadAllText(Log.FilePath))
     End Sub
 
     <Fact>
