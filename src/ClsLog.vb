@@ -48,16 +48,16 @@ Public Class ClsLog
     Public Function GetFullPath(ByVal VarFileName As String) As String
 
         Dim MyName As String
-        Dim VarMirror As Long
+        Dim VarIndex As Long
         MyName = System.Reflection.Assembly.GetExecutingAssembly.Location
         Dim Parts() As String = Split(MyName, IO.Path.DirectorySeparatorChar)
         Dim VarUBound As Long = UBound(Parts)
         MyName = Parts(0)
         ' Skips the last part, the assembly file name, so "C:\App\tool.exe" gives "C:\App\Files\"
         ' plus the name.
-        For VarMirror = 1 To VarUBound - 1
-            MyName = MyName & IO.Path.DirectorySeparatorChar & Parts(CInt(VarMirror))
-        Next VarMirror
+        For VarIndex = 1 To VarUBound - 1
+            MyName = MyName & IO.Path.DirectorySeparatorChar & Parts(CInt(VarIndex))
+        Next VarIndex
         MyName = MyName & IO.Path.DirectorySeparatorChar & "Files" & IO.Path.DirectorySeparatorChar & VarFileName
         GetFullPath = MyName
     End Function 'DONE BASED ON ASSEMBLY FULL PATH NOT FORM PATH
