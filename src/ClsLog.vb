@@ -51,12 +51,11 @@ Public Class ClsLog
         Dim VarIndex As Long
         MyName = System.Reflection.Assembly.GetExecutingAssembly.Location
         Dim Parts() As String = Split(MyName, IO.Path.DirectorySeparatorChar)
-        Dim VarUBound As Long = UBound(Parts)
         MyName = Parts(0)
         ' Skips the last part, the assembly file name, so "C:\App\tool.exe" gives "C:\App\Files\"
         ' plus the name.
-        For VarIndex = 1 To VarUBound - 1
-            MyName = MyName & IO.Path.DirectorySeparatorChar & Parts(CInt(VarIndex))
+        For VarIndex = 1 To UBound(Parts) - 1
+            MyName = MyName & IO.Path.DirectorySeparatorChar & Parts(VarIndex)
         Next VarIndex
         MyName = MyName & IO.Path.DirectorySeparatorChar & "Files" & IO.Path.DirectorySeparatorChar & VarFileName
         GetFullPath = MyName
@@ -82,8 +81,7 @@ Public Class ClsLog
         Try
             ' Entries logged within the same second share one time line.
             If Not (LastTimeLogged = VarTimeString) Then objWriter.WriteLine(VarTimeString)
-            Dim VarText As String = ""
-            VarText = vbTab & vbTab
+            Dim VarText As String = vbTab & vbTab
             If AdvancedMode Then
                 ' Counted modulo 2^32, so the tick counter's wrap gives the true elapsed ms.
                 Dim VarElapsedMS As Long = (CLng(VarDayTickCount) - LastTickOnDay + &H100000000L) Mod &H100000000L
